@@ -43,7 +43,9 @@ Public Class Form1
         Select Case m.Msg
             Case WM_Bmp
                 textBox_C.Text = Int_Count.ToString '讀圖顯示
+                Dim shown As Image = pictureBox1.Image
                 pictureBox1.Image = bmp
+                If shown IsNot Nothing AndAlso shown IsNot bmp Then shown.Dispose() ' release the previous frame's bitmap
                 pictureBox1.Width = bmp.Width
                 pictureBox1.Height = bmp.Height
             Case Else

@@ -58,6 +58,8 @@ Public Class Form1Tests
             Dim first As Integer = Count(form)
             Pump(0.5)
             Assert.True(Count(form) > first + 5, "count " & Count(form) & " after " & first)
+            ' the first frame's bitmap is released once a later one shows
+            Assert.Throws(Of ArgumentException)(Function() image.Width)
         Finally
             form.Close()
         End Try
