@@ -30,9 +30,6 @@ Public Class Form1
     Private m_color As PixelFormat
     Private Int_Count As UInt32 = 0
 
-    ''' <summary>
-    ''' This must stay equal to the literal &amp;H400 that CallBackProc sends.
-    ''' </summary>
     Const WM_Bmp As Integer = &H400 'User Message WM_User
 
     <System.Runtime.InteropServices.DllImport("user32.dll", EntryPoint:="SendMessage", CharSet:=System.Runtime.InteropServices.CharSet.Auto, SetLastError:=True)> _
@@ -75,7 +72,7 @@ Public Class Form1
         End If
         ' SendMessage blocks until the window procedure has handled the message, so the bitmap is
         ' shown on the UI thread before this callback returns.
-        SendMessage(m_handle, &H400, 0, 0) '傳送圖片顯示給主視窗
+        SendMessage(m_handle, WM_Bmp, 0, 0) '傳送圖片顯示給主視窗
 
     End Sub
 
