@@ -84,7 +84,7 @@ Public Class Form1
         Channel = Int16.Parse(comboBox_channel.SelectedItem.ToString) '設定callback要所要顯示圖片的Channel
         ' This is a one-bit channel mask, so channel 0..3 gives 1, 2, 4 or 8, for example channel
         ' 2 gives 4.
-        Dim Channel_0 As Short = 2 ^ Channel
+        Dim Channel_Mask As Short = 2 ^ Channel
         Video_Format = comboBox_format.SelectedIndex
         Select Case comboBox_color.SelectedIndex
             Case 0
@@ -129,7 +129,7 @@ Public Class Form1
 
         AngeloRTV_Set_Color_Format(PortNo, Color_Format) '設定格式
         AngeloRTV_Set_Video_Format(PortNo, Video_Format) '設定格式
-        AngeloRTV_Select_Channel(PortNo, Channel_0) '設定Channel
+        AngeloRTV_Select_Channel(PortNo, Channel_Mask) '設定Channel
     End Sub
 
     Private Sub Form1_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
